@@ -182,6 +182,7 @@ Public NotInheritable Class MainPage
         myClaudiaImage.Height = myBit.PixelHeight
         myClaudiaImage.Width = myBit.PixelWidth
         myClaudiaImage.IsHitTestVisible = False
+        myClaudiaImage.ManipulationMode = ManipulationModes.All
         Dim myCanvasTransform As CompositeTransform = New CompositeTransform()
         ' If neither radio button has been checked, both images get ZIndex 0, and the one added
         ' later draws in front.
@@ -217,6 +218,7 @@ Public NotInheritable Class MainPage
         myFlowerImage.Height = myFlowerBit.PixelHeight
         myFlowerImage.Width = myFlowerBit.PixelWidth
         myFlowerImage.IsHitTestVisible = False
+        myFlowerImage.ManipulationMode = ManipulationModes.All
         Dim myCanvasTransform As CompositeTransform = New CompositeTransform()
         myFlowerImage.SetValue(Canvas.ZIndexProperty, flowerIndex)
         myFlowerImage.RenderTransform = myCanvasTransform
@@ -234,18 +236,28 @@ Public NotInheritable Class MainPage
     End Sub
 
     Private Async Sub saveButton_Click(sender As Object, e As RoutedEventArgs) Handles saveButton.Click
+        Dim current As StorageFolder = KnownFolders.PicturesLibrary
+        Dim myPictureFolder As StorageFolder = Await current.CreateFolderAsync("FlowerAndClaudia", CreationCollisionOption.OpenIfExists)
+        myClaudiaFileName = DateTime.Now.ToString("yyyyMMddHHmmss")
+        ' Render what Canvas1 shows now and write it as a PNG into the picture folder.
+        Dim myRender As New RenderTargetBitmap
+        Await myRender.RenderAsync(Canvas1)
+        Dim myPixels As IBuffer = Await myRender.GetPixelsAsync
+        myPeronalImage = Await myPictureFolder.CreateFileAsync(myClaudiaFileName & ".png", CreationCollisionOption.ReplaceExisting)
+        Using myStream As IRandomAccessStream = Await myPeronalImage.OpenAsync(FileAccessMode.ReadWrite)
+            Dim myEncoder As BitmapEncoder = Await BitmapEncoder.CreateAsync(BitmapEncoder.PngEncoderId, myStream)
+            myEncoder.SetPixelData(BitmapPixelFormat.Bgra8, BitmapAlphaMode.Premultiplied, myRender.PixelWidth, myRender.PixelHeight, 96, 96, myPixels.ToArray)
+            Await myEncoder.FlushAsync
+        End Using
+        ' The record goes into the local folder, so DataShow lists only the picture. DataShowPage
+        ' reads it under the name DataShow gives the picture.
+        Dim myRecord As New XElement("Picture",
+            New XElement("Image", myPeronalImage.Name),
+            New XElement("Claudia", claudiaImageFileName),
+            New XElement("Flower", FlowerFile))
+        Dim myRecordFile As StorageFile = Await ApplicationData.Current.LocalFolder.CreateFileAsync(myClaudiaFileName & ".xml", CreationCollisionOption.ReplaceExisting)
+        Await FileIO.WriteTextAsync(myRecordFile, myRecord.ToString)
+        DataShow()
     End Sub
 
 End Class
-Structure ClaudiaInfo
-    Public Property ClaudiaImage As String
-End Structure
-
-''' <summary>
-''' The size strings and the image URI are bound by the flower list's item template.
-''' </summary>
-Structure FlowerInfo
-    Public Property f_Width As String
-    Public Property f_Height As String
-    Public Property Flower As String
-End Structure
