@@ -21,9 +21,10 @@ Public NotInheritable Class DataShowPage
         Dim myRecord As XElement = XElement.Parse(Await FileIO.ReadTextAsync(myRecordFile))
         Dim myPictureFolder As StorageFolder = Await KnownFolders.PicturesLibrary.GetFolderAsync("FlowerAndClaudia")
         Dim myPicture As StorageFile = Await myPictureFolder.GetFileAsync(myRecord.Element("Image").Value)
-        Dim rafStream As IRandomAccessStreamWithContentType = Await myPicture.OpenReadAsync
         Dim myBit As New BitmapImage
-        myBit.SetSource(rafStream)
+        Using rafStream As IRandomAccessStreamWithContentType = Await myPicture.OpenReadAsync
+            myBit.SetSource(rafStream)
+        End Using
         savedImage.Source = myBit
         claudiaTextBlock.Text = myRecord.Element("Claudia").Value
         flowerTextBlock.Text = myRecord.Element("Flower").Value

@@ -174,9 +174,14 @@ Public NotInheritable Class MainPage
     Private Async Sub claudiaShow()
         Dim newImage As StorageFile
         newImage = Await StorageFile.GetFileFromApplicationUriAsync(New Uri("ms-appx:///Images/" & claudiaImageFileName))
-        Dim rafStream As IRandomAccessStreamWithContentType = Await newImage.OpenReadAsync
         Dim myBit As New BitmapImage
-        myBit.SetSource(rafStream)
+        Using rafStream As IRandomAccessStreamWithContentType = Await newImage.OpenReadAsync
+            myBit.SetSource(rafStream)
+        End Using
+        ' The new picture takes the place of the one chosen before.
+        If myClaudiaImage IsNot Nothing Then
+            Canvas1.Children.Remove(myClaudiaImage)
+        End If
         myClaudiaImage = New Windows.UI.Xaml.Controls.Image
         myClaudiaImage.Source = myBit
         myClaudiaImage.Height = myBit.PixelHeight
@@ -189,16 +194,11 @@ Public NotInheritable Class MainPage
         myClaudiaImage.SetValue(Canvas.ZIndexProperty, Index)
         myClaudiaImage.RenderTransform = myCanvasTransform
 
-        ' Each selection adds another Image and earlier ones stay on Canvas1. myClaudiaImage
-        ' refers only to the newest, so the radio buttons reorder just that one.
         Canvas1.Children.Add(myClaudiaImage)
 
         myClaudiaImage.IsHitTestVisible = True
         AddHandler myClaudiaImage.ManipulationDelta, Sub(mySender As Object, myArgs As ManipulationDeltaRoutedEventArgs)
-                                                         ' The handler reads the field rather than mySender,
-                                                         ' so it always moves whichever image was created
-                                                         ' last.
-                                                         myTrans = myClaudiaImage.RenderTransform
+                                                         myTrans = CType(mySender, Image).RenderTransform
                                                          myTrans.TranslateX += myArgs.Delta.Translation.X
                                                          myTrans.TranslateY += myArgs.Delta.Translation.Y
                                                          ' Scale deltas multiply, so two 1.1 steps give 1.21
@@ -210,9 +210,13 @@ Public NotInheritable Class MainPage
 
     Private Async Sub FlowerShow()
         Dim newFlower As StorageFile = Await StorageFile.GetFileFromApplicationUriAsync(New Uri("ms-appx:///Images/" & FlowerFile))
-        Dim rafFlowerStream As IRandomAccessStreamWithContentType = Await newFlower.OpenReadAsync
         Dim myFlowerBit = New BitmapImage
-        myFlowerBit.SetSource(rafFlowerStream)
+        Using rafFlowerStream As IRandomAccessStreamWithContentType = Await newFlower.OpenReadAsync
+            myFlowerBit.SetSource(rafFlowerStream)
+        End Using
+        If myFlowerImage IsNot Nothing Then
+            Canvas1.Children.Remove(myFlowerImage)
+        End If
         myFlowerImage = New Windows.UI.Xaml.Controls.Image
         myFlowerImage.Source = myFlowerBit
         myFlowerImage.Height = myFlowerBit.PixelHeight
@@ -227,7 +231,7 @@ Public NotInheritable Class MainPage
 
         myFlowerImage.IsHitTestVisible = True
         AddHandler myFlowerImage.ManipulationDelta, Sub(mySender As Object, myflowerArgs As ManipulationDeltaRoutedEventArgs)
-                                                        myFlowerTrans = myFlowerImage.RenderTransform
+                                                        myFlowerTrans = CType(mySender, Image).RenderTransform
                                                         myFlowerTrans.TranslateX += myflowerArgs.Delta.Translation.X
                                                         myFlowerTrans.TranslateY += myflowerArgs.Delta.Translation.Y
                                                         myFlowerTrans.ScaleX *= myflowerArgs.Delta.Scale
