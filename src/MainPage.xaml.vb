@@ -29,7 +29,7 @@ Public NotInheritable Class MainPage
     Dim myClaudiaFileName As String
     Dim xmldoc As XElement
     Dim claudiaImageFileName As String
-    Dim myPeronalImage As StorageFile
+    Dim myPersonalImage As StorageFile
     Dim FlowerFile As String
     Dim flowerXml As XElement
     Dim Index As Integer
@@ -247,8 +247,8 @@ Public NotInheritable Class MainPage
         Dim myRender As New RenderTargetBitmap
         Await myRender.RenderAsync(Canvas1)
         Dim myPixels As IBuffer = Await myRender.GetPixelsAsync
-        myPeronalImage = Await myPictureFolder.CreateFileAsync(myClaudiaFileName & ".png", CreationCollisionOption.ReplaceExisting)
-        Using myStream As IRandomAccessStream = Await myPeronalImage.OpenAsync(FileAccessMode.ReadWrite)
+        myPersonalImage = Await myPictureFolder.CreateFileAsync(myClaudiaFileName & ".png", CreationCollisionOption.ReplaceExisting)
+        Using myStream As IRandomAccessStream = Await myPersonalImage.OpenAsync(FileAccessMode.ReadWrite)
             Dim myEncoder As BitmapEncoder = Await BitmapEncoder.CreateAsync(BitmapEncoder.PngEncoderId, myStream)
             myEncoder.SetPixelData(BitmapPixelFormat.Bgra8, BitmapAlphaMode.Premultiplied, myRender.PixelWidth, myRender.PixelHeight, 96, 96, myPixels.ToArray)
             Await myEncoder.FlushAsync
@@ -256,7 +256,7 @@ Public NotInheritable Class MainPage
         ' The record goes into the local folder, so DataShow lists only the picture. DataShowPage
         ' reads it under the name DataShow gives the picture.
         Dim myRecord As New XElement("Picture",
-            New XElement("Image", myPeronalImage.Name),
+            New XElement("Image", myPersonalImage.Name),
             New XElement("Claudia", claudiaImageFileName),
             New XElement("Flower", FlowerFile))
         Dim myRecordFile As StorageFile = Await ApplicationData.Current.LocalFolder.CreateFileAsync(myClaudiaFileName & ".xml", CreationCollisionOption.ReplaceExisting)
