@@ -32,7 +32,7 @@ Public NotInheritable Class MainPage
     Dim myPersonalImage As StorageFile
     Dim FlowerFile As String
     Dim flowerXml As XElement
-    Dim Index As Integer
+    Dim claudiaIndex As Integer
     Dim flowerIndex As Integer
 
     Protected Overrides Sub OnNavigatedTo(e As NavigationEventArgs)
@@ -93,10 +93,10 @@ Public NotInheritable Class MainPage
     'Set Claudia Index for Imae
     Private Sub frontClaudiaRadioButton_Checked(sender As Object, e As RoutedEventArgs) Handles frontClaudiaRadioButton.Checked
         ' The higher ZIndex draws on top, so 10 over 0 puts the character in front of the flower.
-        Index = 10
+        claudiaIndex = 10
         flowerIndex = 0
         If myClaudiaImage IsNot Nothing Then
-            myClaudiaImage.SetValue(Canvas.ZIndexProperty, Index)
+            myClaudiaImage.SetValue(Canvas.ZIndexProperty, claudiaIndex)
         End If
         If myFlowerImage IsNot Nothing Then
             myFlowerImage.SetValue(Canvas.ZIndexProperty, flowerIndex)
@@ -104,10 +104,10 @@ Public NotInheritable Class MainPage
     End Sub
     'Set Claudia Index for Image
     Private Sub backClaudiaRadioButton_Checked(sender As Object, e As RoutedEventArgs) Handles backClaudiaRadioButton.Checked
-        Index = 0
+        claudiaIndex = 0
         flowerIndex = 10
         If myClaudiaImage IsNot Nothing Then
-            myClaudiaImage.SetValue(Canvas.ZIndexProperty, Index)
+            myClaudiaImage.SetValue(Canvas.ZIndexProperty, claudiaIndex)
         End If
         If myFlowerImage IsNot Nothing Then
             myFlowerImage.SetValue(Canvas.ZIndexProperty, flowerIndex)
@@ -191,7 +191,7 @@ Public NotInheritable Class MainPage
         Dim myCanvasTransform As CompositeTransform = New CompositeTransform()
         ' If neither radio button has been checked, both images get ZIndex 0, and the one added
         ' later draws in front.
-        myClaudiaImage.SetValue(Canvas.ZIndexProperty, Index)
+        myClaudiaImage.SetValue(Canvas.ZIndexProperty, claudiaIndex)
         myClaudiaImage.RenderTransform = myCanvasTransform
 
         Canvas1.Children.Add(myClaudiaImage)
